@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Translates the VBScript file named on the command line and prints its JavaScript.
 ''' </summary>
-Module Program
+Public Module Program
     Sub Main(ByVal args As String())
         If args.Length = 0 Then
             Console.Error.WriteLine("Usage: dotnet run --project example -- file.vbs")

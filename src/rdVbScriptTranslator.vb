@@ -122,7 +122,7 @@ Public Class rdVbScriptTranslator
                 intPos = strVbline.ToLower.IndexOf("not(")
                 Do While intPos > -1
                     If bolIsQuoted(strVbline, intPos) = False Then
-                        strVbline = strVbline.Substring(0, intPos) & " ! " & strVbline.Substring(intPos + 4)
+                        strVbline = strVbline.Substring(0, intPos) & " ! " & strVbline.Substring(intPos + 3)
                     End If
                     intPos = strVbline.ToLower.IndexOf("not(", intPos + 1)
                 Loop
@@ -522,8 +522,7 @@ Public Class rdVbScriptTranslator
                             bolInSub = False
                         End If
                         If strVbline.StartsWith("exit sub", StringComparison.CurrentCultureIgnoreCase) Then
-                            strVbline = "return " & vbNewLine & "}"
-                            bolInSub = False
+                            strVbline = "return " & vbNewLine
                         End If
                     End If
                 End If
@@ -624,9 +623,10 @@ Public Class rdVbScriptTranslator
                 Else
                     Dim bolAssign As Boolean = True
                     ' A left side that contains a space counts as an assignment only when it holds
-                    ' a declaration keyword. A left side with a parenthesis, quote or operator, or
-                    ' whose first character is not a to z, is treated as a comparison.
-                    If strLeft.IndexOf(" ") > -1 Then
+                    ' a declaration keyword; the "try { " that On Error Resume Next puts in front
+                    ' is not counted. A left side with a parenthesis, quote or operator, or whose
+                    ' first character is not a to z, is treated as a comparison.
+                    If strLeft.Replace("try { ", "").IndexOf(" ") > -1 Then
                         If strLeft.ToLower.IndexOf("dim ") = -1 _
                         AndAlso strLeft.ToLower.IndexOf("const ") = -1 _
                         AndAlso strLeft.ToLower.IndexOf("var ") = -1 Then bolAssign = False
@@ -665,11 +665,11 @@ Public Class rdVbScriptTranslator
         Next
 
         ' These replacements run after the = doubling. "a >= b" is first doubled to "a >== b", and
-        ' the last two replacements fold it back to ">=".
+        ' the last two replacements fold it back to ">="; "a => b" is doubled to "a ==> b".
         strOutPut = strOutPut.Replace("<>", "!=")
         strOutPut = strOutPut.Replace("><", "!=")
-        strOutPut = strOutPut.Replace("=<", "<=")
-        strOutPut = strOutPut.Replace("=>", ">=")
+        strOutPut = strOutPut.Replace("==<", "<=")
+        strOutPut = strOutPut.Replace("==>", ">=")
         strOutPut = strOutPut.Replace("<==", "<=")
         strOutPut = strOutPut.Replace(">==", ">=")
 
@@ -695,7 +695,7 @@ Public Class rdVbScriptTranslator
         If ipos > -1 Or bEscape Then
             Dim iSlash As Integer = strVbLine.IndexOf("\")
             Do While iSlash > -1
-                If iSlash < strVbLine.Length Then
+                If iSlash < strVbLine.Length - 1 Then
                     Dim strChar As String = strVbLine.Substring(iSlash + 1, 1)
                     If strChar <> "\" Then
                         strVbLine = strVbLine.Insert(iSlash, "\")
@@ -708,21 +708,22 @@ Public Class rdVbScriptTranslator
                 iSlash = strVbLine.IndexOf("\", iSlash)
             Loop
             If ipos > -1 Then
-                ' 32 is the length of "rddisablejsescapecharacter=true;".
-                strVbLine = strVbLine.Remove(ipos, 32)
+                ' 32 is the length of "rddisablejsescapecharacter=true;". Its index is taken
+                ' again, since doubled backslashes before it have moved it.
+                strVbLine = strVbLine.Remove(strVbLine.ToLower.IndexOf("rddisablejsescapecharacter=true;"), 32)
             End If
         Else
             Dim iPos2 As Integer = 0
             iPos2 = strVbLine.IndexOf("\")
             Do While iPos2 > -1
-                If iPos2 < strVbLine.Length Then
+                If iPos2 < strVbLine.Length - 1 Then
                     Dim strChar As String = strVbLine.Substring(iPos2 + 1, 1)
                     If strChar <> "\" Then
                         Dim iPosEqual As Integer = strVbLine.IndexOf("=")
                         If iPosEqual = -1 Then iPosEqual = 0
-                        ' Only backslashes right of the first = are folded. On a line without an
-                        ' =, scanning starts at index 0.
-                        If iPosEqual < iPos2 Then
+                        ' Only backslashes right of the first = and outside string literals are
+                        ' folded. On a line without an =, scanning starts at index 0.
+                        If iPosEqual < iPos2 AndAlso bolIsQuoted(strVbLine, iPos2) = False Then
                             Dim iPos3 As Integer = 0
                             Dim istring As String = ""
                             Dim bolIsNumber As Boolean = False
