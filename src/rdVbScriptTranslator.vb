@@ -1363,5 +1363,14 @@ Public Class rdVbScriptTranslator
         Return strNewList
     End Function
 
+    ''' <summary>
+    ''' The translator rewrites String(count, char) to vbString(count, char). Returns the first
+    ''' character of strChar repeated intNumber times, so vbString(2, "ab") gives "aa".
+    ''' </summary>
+    Public Function vbString(ByVal intNumber, ByVal strChar)
+        Dim iNumber As Integer = Convert.ToDouble(intNumber.ToString)
+        Return StrDup(iNumber, strChar.ToString)
+    End Function
+
 
 End Class
