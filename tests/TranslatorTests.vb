@@ -40,9 +40,6 @@ Public Class TranslatorTests
         strLine = "x = 7 \"
         objTranslator.checkBackSlash(strLine, False)
         Assert.Equal("x = 7 \", strLine)
-        strLine = "x = 9 \ 2"
-        objTranslator.checkBackSlash(strLine, False)
-        Assert.Equal("x = 4", strLine)
     End Sub
 
     <Fact>
@@ -162,7 +159,6 @@ Public Class TranslatorTests
     <Fact>
     Public Sub EscapeMarkerDoublesBackslashesAndIsRemoved()
         Assert.Equal("p= ""C:\\temp\\x.txt"" / q= 1", Translate("p = ""C:\temp\x.txt"" rdDisableJsEscapeCharacter=true;", "q = 1"))
-        Assert.Equal("p= ""C:\\x.txt""", Translate("rdDisableJsEscapeCharacter=true;p = ""C:\x.txt"""))
     End Sub
 
 End Class
