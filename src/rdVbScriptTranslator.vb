@@ -227,7 +227,7 @@ Public Class rdVbScriptTranslator
             'Objects
             If strOutPut.IndexOf("CreateObject") > -1 Then
                 ' Any CreateObject turns on the file-system pass, which doubles backslashes and
-                ' slashes on lines that call the listed methods.
+                ' quoted slashes on lines that call the listed methods.
                 strOutPut = strOutPut.Replace("CreateObject", "new ActiveXObject")
                 bolCleanupCreateObjects = True
             End If
@@ -248,7 +248,12 @@ Public Class rdVbScriptTranslator
                     For Each strFunction As String In strFunctions
                         If strVbline.ToLower.IndexOf(strFunction) > -1 Then
                             checkBackSlash(strVbline, True)
-                            strVbline = strVbline.Replace("/", "//")
+                            ' Only slashes in string literals are doubled; a division stays.
+                            Dim intSlash As Integer = strVbline.IndexOf("/")
+                            Do While intSlash > -1
+                                If bolIsQuoted(strVbline, intSlash) Then strVbline = strVbline.Insert(intSlash, "/") : intSlash += 1
+                                intSlash = strVbline.IndexOf("/", intSlash + 1)
+                            Loop
                         End If
                     Next
                     strOutPut = strOutPut & strVbline & vbNewLine
@@ -283,7 +288,14 @@ Public Class rdVbScriptTranslator
                             If Not strAfterFunction.StartsWith("(") Then
                                 If Not (strcharcode > 96 And strcharcode < 123) Then
                                     If Not (strcharcode > 47 And strcharcode < 58) Then
-                                        strVbline = strVbline.Substring(0, intPos + strFunction.Length) & "()" & strAfterFunction
+                                        ' A call that makes up the whole statement, such as
+                                        ' f.WriteLine "x" alone or after Then or Else, takes the
+                                        ' rest of the line as arguments.
+                                        If strChar = " " AndAlso (" " & strVbline.Substring(0, intPos)).ToLower.Split({" then ", " else "}, StringSplitOptions.None).Last.Trim.IndexOfAny({" "c, "="c}) = -1 Then
+                                            strVbline = strVbline.Substring(0, intPos + strFunction.Length) & "(" & strAfterFunction & ")"
+                                        Else
+                                            strVbline = strVbline.Substring(0, intPos + strFunction.Length) & "()" & strAfterFunction
+                                        End If
                                     End If
                                 End If
                             End If
@@ -385,9 +397,8 @@ Public Class rdVbScriptTranslator
             strOutPut = ""
             For Each strLine As String In Split(strInput, vbNewLine)
                 ' The VBScript call re.Replace(s, "-") becomes the JavaScript s.replace(re, "-").
-                ' The regex name and the first argument swap places through the placeholder
-                ' ZZZ123ZZZ, which stops the second swap from undoing the first. String.Replace
-                ' swaps every occurrence of both texts on the line.
+                ' The regex name and the first argument swap places in the call alone, so other
+                ' names on the line that hold either text are kept.
                 If strLine.ToLower.IndexOf(".replace") > -1 And strLine.IndexOf(strRegExName) > -1 Then
                     Dim iStart As Integer
                     Dim strPatternToRemove As String
@@ -396,9 +407,7 @@ Public Class rdVbScriptTranslator
                     ' The first argument is the text between the first "(" and the first "," on
                     ' the line.
                     strPatternToRemove = strLine.Substring(iStart, strLine.IndexOf(",") - iStart)
-                    strPatternIntermediary = strLine.Replace(strRegExName, "ZZZ123ZZZ")
-                    strPatternIntermediary = strPatternIntermediary.Replace(strPatternToRemove, strRegExName)
-                    strPatternIntermediary = strPatternIntermediary.Replace("ZZZ123ZZZ", strPatternToRemove)
+                    strPatternIntermediary = strLine.Replace(strRegExName & ".Replace(" & strPatternToRemove & ",", strPatternToRemove & ".Replace(" & strRegExName & ",")
                     strPatternIntermediary = strPatternIntermediary.Replace(".Replace", ".replace")
                     strLine = strPatternIntermediary
                 End If
@@ -457,9 +466,10 @@ Public Class rdVbScriptTranslator
                 ' A Function's return value is held in a local named after the function plus
                 ' Output, since VBScript returns a value by assigning to the function name.
                 ' "Function Add(a, b)" opens as "function Add(a, b) {" followed by "var
-                ' AddOutput". "Add = a + b" becomes "AddOutput = a + b", and End Function or Exit
-                ' Function becomes "return AddOutput". The name runs from index 9 to the first
-                ' "(", so the declaration needs parentheses.
+                ' AddOutput". "Add = a + b" becomes "AddOutput = a + b", where only the whole name
+                ' is renamed, so AddOne stays. End Function or Exit Function becomes "return
+                ' AddOutput". The name runs from index 9 to the first "(", so the declaration
+                ' needs parentheses.
                 If strVbline.StartsWith("function ", StringComparison.CurrentCultureIgnoreCase) Then
                     bolInFunction = True
                     strFunctionName = strVbline.Substring(9, strVbline.IndexOf("(") - 9)
@@ -474,10 +484,10 @@ Public Class rdVbScriptTranslator
                 Else
                     If bolInFunction Then
                         If strVbline.StartsWith(strFunctionName) Then
-                            strVbline = strVbline.Replace(strFunctionName, strFunctionOutput)
+                            strVbline = Text.RegularExpressions.Regex.Replace(strVbline, "\b" & strFunctionName.Trim & "\b", strFunctionOutput)
                         End If
                         If strVbline.StartsWith("try { " & strFunctionName) Then
-                            strVbline = strVbline.Replace(strFunctionName, strFunctionOutput)
+                            strVbline = Text.RegularExpressions.Regex.Replace(strVbline, "\b" & strFunctionName.Trim & "\b", strFunctionOutput)
                         End If
                         If strVbline.StartsWith("end function", StringComparison.CurrentCultureIgnoreCase) Then
                             strVbline = "return " & strFunctionOutput & vbNewLine & "}"
@@ -549,7 +559,7 @@ Public Class rdVbScriptTranslator
                 strVbline = "}" & vbNewLine & "else if (" & strCondition & ") " & vbNewLine & " {" & vbNewLine
             Else
                 If strVbline.ToLower.IndexOf("else") = 0 Then
-                    strVbline = strVbline.ToLower.Replace("else", vbNewLine & "}" & vbNewLine & "else" & vbNewLine & "{" & vbNewLine)
+                    strVbline = vbNewLine & "}" & vbNewLine & "else" & vbNewLine & "{" & vbNewLine & strVbline.Substring(4)
                 End If
             End If
             If strVbline.ToLower.IndexOf("end if") = 0 Then
@@ -686,8 +696,9 @@ Public Class rdVbScriptTranslator
     ''' This routine has two modes. In escape mode (bEscape, or the marker on the line) each lone
     ''' backslash is doubled and existing \\ pairs are skipped. In the other mode, each backslash
     ''' right of the first = with numeric literals on both sides is folded, so "x = 7 \ 2" becomes
-    ''' "x = 3". Operands can hold digits, minus signs and dots. Both are rounded with Math.Round
-    ''' first, which rounds halves to even.
+    ''' "x = 3". An operand is a run of digits and dots, past spaces only, and the right one may
+    ''' start with a minus; digits that end a name such as x1 are no operand. Both are rounded
+    ''' with Math.Round first, which rounds halves to even.
     ''' </summary>
     Public Sub checkBackSlash(ByRef strVbLine As String, ByVal bEscape As Boolean)
         Dim ipos As Object
@@ -730,14 +741,17 @@ Public Class rdVbScriptTranslator
 
                             ' This walks left from the backslash, skipping spaces, and collects
                             ' the operand's characters in reverse order; StrReverse restores them.
-                            ' It stops at the first non-numeric character after a numeric one.
+                            ' It stops at the first character that is no digit, dot or leading
+                            ' space. A minus on the left is left in place, which gives the same
+                            ' value.
                             For iPos3 = (iPos2 - 1) To iPosEqual Step -1
                                 Dim iChar As Integer = Asc(strVbLine.Substring(iPos3, 1))
-                                If (iChar > 47 And iChar < 58) Or iChar = 45 Or iChar = 46 Then
+                                If (iChar > 47 And iChar < 58) Or iChar = 46 Then
                                     bolIsNumber = True
                                     istring = istring & strVbLine.Substring(iPos3, 1)
                                 Else
-                                    If bolIsNumber Then
+                                    If bolIsNumber AndAlso (Char.IsLetter(strVbLine, iPos3) Or iChar = 95) Then istring = ""
+                                    If bolIsNumber Or iChar <> 32 Then
                                         Exit For
                                     End If
                                 End If
@@ -749,11 +763,11 @@ Public Class rdVbScriptTranslator
                                 bolIsNumber = False
                                 For iPos4 = (iPos2 + 1) To strVbLine.Length - 1
                                     Dim iChar As Integer = Asc(strVbLine.Substring(iPos4, 1))
-                                    If (iChar > 47 And iChar < 58) Or iChar = 45 Or iChar = 46 Then
+                                    If (iChar > 47 And iChar < 58) Or (iChar = 45 And Not bolIsNumber) Or iChar = 46 Then
                                         bolIsNumber = True
                                         istring2 = istring2 & strVbLine.Substring(iPos4, 1)
                                     Else
-                                        If bolIsNumber Then
+                                        If bolIsNumber Or iChar <> 32 Then
                                             Exit For
                                         End If
                                     End If
@@ -872,8 +886,8 @@ Public Class rdVbScriptTranslator
         Next
         ' The first assignment to an undeclared name that starts with a letter or underscore gets
         ' a "var name" line above it. The name is then recorded, so later assignments are left
-        ' alone. "total = 0" becomes "var total" then "total = 0". Indexed, called and prototype
-        ' targets are skipped.
+        ' alone. "total = 0" becomes "var total" then "total = 0". Indexed, called and dotted
+        ' (member and prototype) targets are skipped.
         For Each strVbline In Split(strInput, vbNewLine)
             Dim intPos As Integer = strVbline.IndexOf("=")
             Dim strLeft As String
@@ -901,7 +915,7 @@ Public Class rdVbScriptTranslator
                         strOutput = strOutput & strVbline & vbNewLine
                         Continue For
                     End If
-                    If strVariable.IndexOf(".prototype") > -1 Then
+                    If strVariable.IndexOf(".") > -1 Then
                         strOutput = strOutput & strVbline & vbNewLine
                         Continue For
                     End If

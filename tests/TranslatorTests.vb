@@ -26,6 +26,7 @@ Public Class TranslatorTests
     Public Sub ModernizeJScriptSplitsDeclaresAndQuotesEval()
         Assert.Equal("var a" & vbNewLine & "a = 1;" & vbNewLine & " var b = eval(""f(\""x\"")"");" & vbNewLine & vbNewLine & vbNewLine,
                      objTranslator.ModernizeJScript("a = 1; var b = eval(f(""x""));"))
+        Assert.Equal("o.value = 1" & vbNewLine & vbNewLine, objTranslator.ModernizeJScript("o.value = 1"))
         Assert.Equal("", objTranslator.ModernizeJScript(""))
     End Sub
 
@@ -80,7 +81,7 @@ Public Class TranslatorTests
 
     <Fact>
     Public Sub IntegerDivisionOutsideStrings()
-        Assert.Equal("q= 3 / s= ""7 \ 2""", Translate("q = 7 \ 2", "s = ""7 \ 2"""))
+        Assert.Equal("q= 3 / s= ""7 \ 2"" / y= x1 \ 2", Translate("q = 7 \ 2", "s = ""7 \ 2""", "y = x1 \ 2"))
     End Sub
 
     <Fact>
@@ -105,14 +106,15 @@ Public Class TranslatorTests
 
     <Fact>
     Public Sub ListedMethodsGetParentheses()
-        Assert.Equal("s= f.ReadLine() / f.Close() / t= f.ReadLine(1) / u= f.Closed",
-                     Translate("s = f.ReadLine", "f.Close", "t = f.ReadLine(1)", "u = f.Closed"))
+        Assert.Equal("s= f.ReadLine() / f.Close() / t= f.ReadLine(1) / u= f.Closed / f.WriteLine(""x"" + s)",
+                     Translate("s = f.ReadLine", "f.Close", "t = f.ReadLine(1)", "u = f.Closed", "f.WriteLine ""x"" & s"))
     End Sub
 
     <Fact>
     Public Sub FirstRegExpWithItsOptions()
-        Assert.Equal("re= new RegExp(""a+"", ""gi"") / s= t.replace(re, ""-"")",
-                     Translate("Set re = New RegExp", "re.Pattern = ""a+""", "re.Global = True", "re.IgnoreCase = True", "s = re.Replace(t, ""-"")"))
+        Assert.Equal("re= new RegExp(""a+"", ""gi"") / s= t.replace(re, ""-"") / res= res.replace(re, """")",
+                     Translate("Set re = New RegExp", "re.Pattern = ""a+""", "re.Global = True", "re.IgnoreCase = True", "s = re.Replace(t, ""-"")",
+                               "res = re.Replace(res, """")"))
         Assert.Equal("re= new RegExp(p ,"""")", Translate("Set re = New RegExp", "re.Pattern = p", "re.Global = False"))
     End Sub
 
@@ -134,9 +136,9 @@ Public Class TranslatorTests
 
     <Fact>
     Public Sub FunctionAndSubWithExitAndEnd()
-        Assert.Equal("function Add( a,  b) { / var AddOutput / if (a== 0) { / return AddOutput / } / AddOutput= a + b / return AddOutput / } / " &
+        Assert.Equal("function Add( a,  b) { / var AddOutput / if (a== 0) { / return AddOutput / } / AddOutput= a + b / AddOutput= AddOutput + AddOne(b) / return AddOutput / } / " &
                      "function Foo() { / if (x) { / return / } / y= 1 / return / }",
-                     Translate("Function Add(ByVal a, ByVal b)", "If a = 0 Then Exit Function", "Add = a + b", "End Function",
+                     Translate("Function Add(ByVal a, ByVal b)", "If a = 0 Then Exit Function", "Add = a + b", "Add = Add + AddOne(b)", "End Function",
                                "Sub Foo()", "If x Then Exit Sub", "y = 1", "End Sub"))
     End Sub
 
