@@ -16,7 +16,6 @@ Public Class rdVbScriptTranslator
         Dim strVbline As String
         Dim intPos As Integer
         Dim strFunctions() As String
-        Dim strOffSet As String
         Dim strOutPut As String = ""
         Dim strPreOutPut As String = ""
         Dim bolCleanupCreateObjects As Boolean = False
@@ -284,10 +283,10 @@ Public Class rdVbScriptTranslator
                         Dim strAfterFunction As String = strVbline.Substring(intPos + strFunction.Length).Trim
                         If Not String.IsNullOrEmpty(strAfterFunction) Then
                             Dim strChar As String = strVbline.Substring(intPos + strFunction.Length, 1)
-                            Dim strcharcode As Integer = Asc(strChar.ToLower)
+                            Dim intCharCode As Integer = Asc(strChar.ToLower)
                             If Not strAfterFunction.StartsWith("(") Then
-                                If Not (strcharcode > 96 And strcharcode < 123) Then
-                                    If Not (strcharcode > 47 And strcharcode < 58) Then
+                                If Not (intCharCode > 96 And intCharCode < 123) Then
+                                    If Not (intCharCode > 47 And intCharCode < 58) Then
                                         ' A call that makes up the whole statement, such as
                                         ' f.WriteLine "x" alone or after Then or Else, takes the
                                         ' rest of the line as arguments.
@@ -359,7 +358,7 @@ Public Class rdVbScriptTranslator
 
             strInput = strOutPut
             strOutPut = ""
-            Dim strOptions As Object = ""
+            Dim strOptions As String = ""
             For Each strLine As String In Split(strInput, vbNewLine)
                 ' Lines setting Global or IgnoreCase to True are removed and become the flags g
                 ' and i, in that order. With Pattern = "ab" and Global = True, the constructor
@@ -401,15 +400,13 @@ Public Class rdVbScriptTranslator
                 ' names on the line that hold either text are kept.
                 If strLine.ToLower.IndexOf(".replace") > -1 And strLine.IndexOf(strRegExName) > -1 Then
                     Dim iStart As Integer
-                    Dim strPatternToRemove As String
-                    Dim strPatternIntermediary As String
+                    Dim strFirstArgument As String
                     iStart = strLine.IndexOf("(") + 1
                     ' The first argument is the text between the first "(" and the first "," on
                     ' the line.
-                    strPatternToRemove = strLine.Substring(iStart, strLine.IndexOf(",") - iStart)
-                    strPatternIntermediary = strLine.Replace(strRegExName & ".Replace(" & strPatternToRemove & ",", strPatternToRemove & ".Replace(" & strRegExName & ",")
-                    strPatternIntermediary = strPatternIntermediary.Replace(".Replace", ".replace")
-                    strLine = strPatternIntermediary
+                    strFirstArgument = strLine.Substring(iStart, strLine.IndexOf(",") - iStart)
+                    strLine = strLine.Replace(strRegExName & ".Replace(" & strFirstArgument & ",", strFirstArgument & ".Replace(" & strRegExName & ",")
+                    strLine = strLine.Replace(".Replace", ".replace")
                 End If
                 strOutPut = strOutPut & strLine & vbNewLine
             Next
@@ -701,7 +698,7 @@ Public Class rdVbScriptTranslator
     ''' with Math.Round first, which rounds halves to even.
     ''' </summary>
     Public Sub checkBackSlash(ByRef strVbLine As String, ByVal bEscape As Boolean)
-        Dim ipos As Object
+        Dim ipos As Integer
         ipos = strVbLine.ToLower.IndexOf("rddisablejsescapecharacter=true;")
         If ipos > -1 Or bEscape Then
             Dim iSlash As Integer = strVbLine.IndexOf("\")
@@ -736,7 +733,7 @@ Public Class rdVbScriptTranslator
                         ' folded. On a line without an =, scanning starts at index 0.
                         If iPosEqual < iPos2 AndAlso bolIsQuoted(strVbLine, iPos2) = False Then
                             Dim iPos3 As Integer = 0
-                            Dim istring As String = ""
+                            Dim strNumber1 As String = ""
                             Dim bolIsNumber As Boolean = False
 
                             ' This walks left from the backslash, skipping spaces, and collects
@@ -748,42 +745,42 @@ Public Class rdVbScriptTranslator
                                 Dim iChar As Integer = Asc(strVbLine.Substring(iPos3, 1))
                                 If (iChar > 47 And iChar < 58) Or iChar = 46 Then
                                     bolIsNumber = True
-                                    istring = istring & strVbLine.Substring(iPos3, 1)
+                                    strNumber1 = strNumber1 & strVbLine.Substring(iPos3, 1)
                                 Else
-                                    If bolIsNumber AndAlso (Char.IsLetter(strVbLine, iPos3) Or iChar = 95) Then istring = ""
+                                    If bolIsNumber AndAlso (Char.IsLetter(strVbLine, iPos3) Or iChar = 95) Then strNumber1 = ""
                                     If bolIsNumber Or iChar <> 32 Then
                                         Exit For
                                     End If
                                 End If
                             Next
-                            If istring.Length > 0 Then
-                                istring = StrReverse(istring)
-                                Dim istring2 As String = ""
+                            If strNumber1.Length > 0 Then
+                                strNumber1 = StrReverse(strNumber1)
+                                Dim strNumber2 As String = ""
                                 Dim iPos4 As Integer = 0
                                 bolIsNumber = False
                                 For iPos4 = (iPos2 + 1) To strVbLine.Length - 1
                                     Dim iChar As Integer = Asc(strVbLine.Substring(iPos4, 1))
                                     If (iChar > 47 And iChar < 58) Or (iChar = 45 And Not bolIsNumber) Or iChar = 46 Then
                                         bolIsNumber = True
-                                        istring2 = istring2 & strVbLine.Substring(iPos4, 1)
+                                        strNumber2 = strNumber2 & strVbLine.Substring(iPos4, 1)
                                     Else
                                         If bolIsNumber Or iChar <> 32 Then
                                             Exit For
                                         End If
                                     End If
                                 Next
-                                If istring2.Length > 0 Then
+                                If strNumber2.Length > 0 Then
                                     ' Removes everything from the first operand's first character
                                     ' to the end of the second operand, then inserts the quotient.
                                     ' For "x = 7 \ 2" this is Remove(4, 5), which leaves "x = "
                                     ' before "3" goes in.
                                     strVbLine = strVbLine.Remove(iPos3 + 1, iPos4 - 1 - iPos3)
                                     Dim dNum1, dNum2 As Double
-                                    Dim dResult As Integer
-                                    Double.TryParse(istring2, dNum2)
-                                    Double.TryParse(istring, dNum1)
-                                    dResult = CInt(Math.Round(dNum1) \ Math.Round(dNum2))
-                                    strVbLine = strVbLine.Insert(iPos3 + 1, dResult)
+                                    Dim intResult As Integer
+                                    Double.TryParse(strNumber2, dNum2)
+                                    Double.TryParse(strNumber1, dNum1)
+                                    intResult = CInt(Math.Round(dNum1) \ Math.Round(dNum2))
+                                    strVbLine = strVbLine.Insert(iPos3 + 1, intResult)
                                     ' Resets the scan after a fold. In Visual Basic the comparison
                                     ' gives -1 when true and 0 when false, so after the increment
                                     ' below the next backslash search starts at index 0 or 1 of
@@ -871,15 +868,15 @@ Public Class rdVbScriptTranslator
         strInput = strOutput
         strOutput = ""
         Dim lstVariables As New List(Of String)
-        Dim strVbLineTrimmed As String
+        Dim strDeclarations As String
 
         For Each strVbline In Split(strInput, vbNewLine)
             ' Declared names come from var lines split on commas. Each piece is stored as it comes
             ' from the split, spaces and initialisers included.
             If strVbline.Trim.ToLower.StartsWith("var ") Then
-                strVbLineTrimmed = strVbline.Substring(strVbline.ToLower.IndexOf("var") + 4)
+                strDeclarations = strVbline.Substring(strVbline.ToLower.IndexOf("var") + 4)
 
-                For Each strVar As String In strVbLineTrimmed.Split(",")
+                For Each strVar As String In strDeclarations.Split(",")
                     lstVariables.Add(strVar)
                 Next
             End If
