@@ -1052,38 +1052,38 @@ Public Class rdVbScriptTranslator
 
     Public Function vbFormatCurrency(ByVal inVal, ByVal intNumDigAfterDec)
         Dim dblInput As Double = Convert.ToDouble(inVal.ToString)
-        Dim iNDAD As Integer = Convert.ToDouble(intNumDigAfterDec.ToString)
-        Return FormatCurrency(dblInput, iNDAD)
+        Dim iNumDigAfterDec As Integer = Convert.ToDouble(intNumDigAfterDec.ToString)
+        Return FormatCurrency(dblInput, iNumDigAfterDec)
     End Function
 
     Public Function vbFormatCurrency(ByVal inVal, ByVal intNumDigAfterDec, ByVal IncludeLeadingDigit)
         Dim dblInput As Double = Convert.ToDouble(inVal.ToString)
-        Dim iNDAD As Integer = Convert.ToDouble(intNumDigAfterDec.ToString) 'Integer
+        Dim iNumDigAfterDec As Integer = Convert.ToDouble(intNumDigAfterDec.ToString) 'Integer
         Dim iLeadDigit As TriState 'TriState
         iLeadDigit = Convert.ToDouble(IncludeLeadingDigit.ToString)
-        Return FormatCurrency(dblInput, iNDAD, iLeadDigit)
+        Return FormatCurrency(dblInput, iNumDigAfterDec, iLeadDigit)
     End Function
 
     Public Function vbFormatCurrency(ByVal inVal, ByVal intNumDigAfterDec, ByVal IncludeLeadingDigit, ByVal UseParensForNegativeNumbers)
         Dim dblInput As Double = Convert.ToDouble(inVal.ToString)
-        Dim iNDAD As Integer = Convert.ToInt32(Convert.ToDouble(intNumDigAfterDec.ToString)) 'Integer
+        Dim iNumDigAfterDec As Integer = Convert.ToDouble(intNumDigAfterDec.ToString) 'Integer
         Dim iLeadDigit As TriState 'TriState
-        iLeadDigit = Convert.ToInt32(Convert.ToDouble(IncludeLeadingDigit.ToString))
+        iLeadDigit = Convert.ToDouble(IncludeLeadingDigit.ToString)
         Dim iUseParens As TriState
-        iUseParens = Convert.ToInt32(Convert.ToDouble(UseParensForNegativeNumbers.ToString))
-        Return FormatCurrency(dblInput, iNDAD, iLeadDigit, iUseParens)
+        iUseParens = Convert.ToDouble(UseParensForNegativeNumbers.ToString)
+        Return FormatCurrency(dblInput, iNumDigAfterDec, iLeadDigit, iUseParens)
     End Function
 
     Public Function vbFormatCurrency(ByVal inVal, ByVal intNumDigAfterDec, ByVal IncludeLeadingDigit, ByVal UseParensForNegativeNumbers, ByVal GroupDigit)
         Dim dblInput As Double = Convert.ToDouble(inVal.ToString)
-        Dim iNDAD As Integer = Convert.ToInt32(Convert.ToDouble(intNumDigAfterDec.ToString)) 'Integer
+        Dim iNumDigAfterDec As Integer = Convert.ToDouble(intNumDigAfterDec.ToString) 'Integer
         Dim iLeadDigit As TriState 'TriState
-        iLeadDigit = Convert.ToInt32(Convert.ToDouble(IncludeLeadingDigit.ToString))
+        iLeadDigit = Convert.ToDouble(IncludeLeadingDigit.ToString)
         Dim iUseParens As TriState
-        iUseParens = Convert.ToInt32(Convert.ToDouble(UseParensForNegativeNumbers.ToString))
+        iUseParens = Convert.ToDouble(UseParensForNegativeNumbers.ToString)
         Dim iGroupDigit As TriState
-        iGroupDigit = Convert.ToInt32(Convert.ToDouble(GroupDigit.ToString))
-        Return FormatCurrency(dblInput, iNDAD, iLeadDigit, iUseParens, iGroupDigit)
+        iGroupDigit = Convert.ToDouble(GroupDigit.ToString)
+        Return FormatCurrency(dblInput, iNumDigAfterDec, iLeadDigit, iUseParens, iGroupDigit)
     End Function
 
     Public Function vbFormatPercent(ByVal inVal)
@@ -1207,7 +1207,7 @@ Public Class rdVbScriptTranslator
 
     Public Function vbDatePart(ByVal strInterval, ByVal strDate, ByVal iFirstDay, ByVal iFirstWeek)
         Dim fdow As Microsoft.VisualBasic.FirstDayOfWeek = FirstDayOfWeek.System
-        Dim fwoy As Microsoft.VisualBasic.FirstWeekOfYear = FirstDayOfWeek.System
+        Dim fwoy As Microsoft.VisualBasic.FirstWeekOfYear = FirstWeekOfYear.System
         fdow = CInt(iFirstDay)
         fwoy = CInt(iFirstWeek)
         Return DatePart(strInterval, DateTime.Parse(strDate), fdow, fwoy)
@@ -1230,8 +1230,7 @@ Public Class rdVbScriptTranslator
     ''' </summary>
     Public Function vbCByte(ByVal strIn)
         Dim dblVal As Double = Convert.ToDouble(strIn)
-        Dim bytVal As Byte = CByte(dblVal)
-        Return bytVal
+        Return CByte(dblVal)
     End Function
 
     Public Function vbChr(ByVal strIn)
@@ -1241,24 +1240,20 @@ Public Class rdVbScriptTranslator
 
     Public Function vbCCur(ByVal strIn)
         Dim dblVal As Double = CDbl(strIn.ToString)
-        Dim decimalVal As Decimal = Decimal.Parse(dblVal.ToString, System.Globalization.NumberStyles.Currency)
-        Return decimalVal
+        Return Decimal.Parse(dblVal.ToString, System.Globalization.NumberStyles.Currency)
     End Function
 
     Public Function vbCDate(ByVal strIn)
-        Dim DateVal As Date = CDate(strIn)
-        Return DateVal
+        Return CDate(strIn)
     End Function
 
     Public Function vbCDbl(ByVal strIn)
-        Dim CDblVal As Double = CDbl(strIn.ToString)
-        Return CDblVal
+        Return CDbl(strIn.ToString)
     End Function
 
     Public Function vbCSng(ByVal strIn)
 
-        Dim CSngVal As Single = CSng(strIn.ToString)
-        Return CSngVal
+        Return CSng(strIn.ToString)
     End Function
 
     Public Function vbFormatNumber(ByVal inVal)
@@ -1301,13 +1296,13 @@ Public Class rdVbScriptTranslator
     ''' at position start, so characters before it are dropped. A count of -1 replaces every match.
     ''' </summary>
     Public Function vbReplace(ByVal strIn, ByVal strFind, ByVal strReplace, ByVal start, ByVal count, ByVal [compare])
-        Dim iIstart As Integer 'Integer
-        iIstart = Convert.ToDouble(start.ToString)
+        Dim iStart As Integer 'Integer
+        iStart = Convert.ToDouble(start.ToString)
         Dim iCount As Integer 'Integer
         iCount = Convert.ToDouble(count.ToString)
         Dim iCompare As Integer '(Microsoft.VisualBasic.CompareMethod)
         iCompare = Convert.ToDouble([compare].ToString)
-        Return Replace(CStr(strIn), CStr(strFind), CStr(strReplace), iIstart, iCount, iCompare)
+        Return Replace(CStr(strIn), CStr(strFind), CStr(strReplace), iStart, iCount, iCompare)
     End Function
 
     ''' <summary>
@@ -1335,8 +1330,7 @@ Public Class rdVbScriptTranslator
         Else
             iDig = Math.Pow(10, Math.Abs(iDig))
             dblInput = dblInput / iDig
-            Dim temp As Integer = CInt(dblInput)
-            dblInput = temp * iDig
+            dblInput = CInt(dblInput) * iDig
             Return dblInput
         End If
 
@@ -1370,8 +1364,7 @@ Public Class rdVbScriptTranslator
         Return vbSplit(sExpr, sDelim, iCount, 1)
     End Function
     Public Function vbSplit(ByVal sExpr As String, ByVal sDelim As String, ByVal iCount As Integer, ByVal iCompare As Integer)
-        Dim strNewList() As String = Split(sExpr, sDelim, iCount, iCompare)
-        Return strNewList
+        Return Split(sExpr, sDelim, iCount, iCompare)
     End Function
 
     ''' <summary>
