@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports Xunit
 
 ''' <summary>
-''' Jobs 3 to 7: the VBScript-style helpers that translated scripts call. The helpers format and
+''' Tests the VBScript-style helpers that translated scripts call. The helpers format and
 ''' parse with the current culture, so each test pins the invariant culture. Most return a loose
 ''' Object, so those results are compared as Object.
 ''' </summary>

@@ -1,8 +1,8 @@
 Imports Xunit
 
 ''' <summary>
-''' Jobs 1, 2, 8 and 9: VbsToJs, ModernizeJScript, the shared text helpers and the example, then
-''' the rules that VbsToJs rests on, one group a rule.
+''' Tests VbsToJs, ModernizeJScript, the shared text helpers and the example, then the rules
+''' that VbsToJs rests on, one group a rule.
 ''' </summary>
 Public Class TranslatorTests
 
