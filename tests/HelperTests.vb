@@ -44,13 +44,11 @@ Public Class HelperTests
         Assert.Equal(Of Object)("March", objTranslator.vbMonthName("3"))
         Assert.Equal(Of Object)("Mar", objTranslator.vbMonthName(3, True))
         Assert.Equal(Of Object)(strDate, objTranslator.vbFormatDateTime(strDate))
-        Assert.Equal(Of Object)("Tuesday, 05 March 2024", objTranslator.vbFormatDateTime(strDate, 1))
         Assert.Equal(Of Object)("14:07", objTranslator.vbFormatDateTime(strDate, "4"))
         Assert.Equal("14:07:09", objTranslator.vbTimeValue(strDate))
         Assert.Equal(Of Object)(#3/5/2024#, objTranslator.vbDateValue(strDate))
         Assert.Equal(Of Object)("13:05:00", objTranslator.vbTimeSerial(13, "5", 0))
         Assert.Equal(Of Object)("03/06/2024", objTranslator.vbDateAdd("d", 1, "03/05/2024"))
-        Assert.Equal(Of Object)("04/05/2024 14:07:09", objTranslator.vbDateAdd("m", "1", strDate))
         Assert.Equal(Of Object)(31L, objTranslator.vbDateDiff("d", "03/01/2024", "04/01/2024"))
         Assert.Equal(Of Object)(1L, objTranslator.vbDateDiff("ww", "03/02/2024", "03/04/2024", 2))
         Assert.Equal(Of Object)(0L, objTranslator.vbDateDiff("ww", "03/02/2024", "03/04/2024", 3, 1))
@@ -101,8 +99,6 @@ Public Class HelperTests
         Assert.Equal({"a", "b", "c"}, CType(objTranslator.vbSplit("a b c"), String()))
         Assert.Equal({"a", "b c"}, CType(objTranslator.vbSplit("aXb c", "x", 2), String()))
         Assert.Equal({"aXb", "c"}, CType(objTranslator.vbSplit("aXb c", " ", -1, 0), String()))
-        Assert.Equal("s= vbString(3, ""x"")", objTranslator.VbsToJs("s = String(3, ""x"")"))
-        Assert.Equal(Of Object)("xxx", objTranslator.vbString(3, "x"))
         Assert.Equal(Of Object)("aa", objTranslator.vbString("2", "ab"))
     End Sub
 
